@@ -40,7 +40,7 @@ Partial Class AmigaLook
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
         Me.AutoScroll = True
         Me.BackColor = System.Drawing.SystemColors.Desktop
-        Me.ClientSize = New System.Drawing.Size(240, 268)
+        Me.ClientSize = New System.Drawing.Size(640, 640)
         Me.Menu = Me.MainMenu1
         Me.Name = "AmigaLook"
         Me.Text = "AmigaLook"

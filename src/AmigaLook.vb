@@ -147,7 +147,7 @@ Public Class AmigaLook
         ' Without a sensor the timer is never enabled, so GetGVector is never called.
         If CapteurMouvement Is Nothing Then
             MsgBox("Impossible d'initialiser l'accélérométre", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Erreur Amigalook")
-            Me.Close()
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
         Else
             TimerLux.Enabled = True
         End If
