@@ -8,10 +8,8 @@ Namespace Sensors
         Public Z As Double
     End Structure
 
-    Public Delegate Sub OrientationChangedEventHandler(ByVal sender As Object)
-
     Public Interface IGSensor
-        Event OrientationChanged As OrientationChangedEventHandler
+        Event OrientationChanged(ByVal sender As Object)
         Function GetGVector() As GVector
     End Interface
 
@@ -28,7 +26,7 @@ Namespace Sensors
             Implements IGSensor
 
             ' Declared for the form's handler; this stand-in never raises it.
-            Public Event OrientationChanged As OrientationChangedEventHandler Implements IGSensor.OrientationChanged
+            Public Event OrientationChanged(ByVal sender As Object) Implements IGSensor.OrientationChanged
 
             ' Read afresh on every call, so the tilt can be changed while the program runs.
             Public Function GetGVector() As GVector Implements IGSensor.GetGVector
