@@ -78,6 +78,7 @@ Public Class AmigaLook
     End Sub
 
     Private Sub InitVertical()
+        If Fondecran IsNot Nothing Then Fondecran.Dispose() : Fondoeil.Dispose() : pupille.Dispose()
 
         Fondecran = New Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("AmigaLook.cadranvertical.png"))
 
@@ -107,6 +108,7 @@ Public Class AmigaLook
 
     End Sub
     Private Sub InitHorizontal()
+        If Fondecran IsNot Nothing Then Fondecran.Dispose() : Fondoeil.Dispose() : pupille.Dispose()
 
         Fondecran = New Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("AmigaLook.cadranhorizontal.png"))
 
@@ -233,6 +235,7 @@ Public Class AmigaLook
         'Fond de l'oeil
         Dim Oeil1 As New Bitmap(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("AmigaLook.fond.png"))
 
+        GraphBK.Dispose()
         GraphBK = Graphics.FromImage(Oeil1)
 
         ' This key from fond.png's corner stays in force for the draw onto Oeil1 and for both
@@ -264,6 +267,9 @@ Public Class AmigaLook
 
 
         GraphBK.Dispose()
+        OeilBK.Dispose()
+        pupille1.Dispose()
+        Oeil1.Dispose()
 
 
     End Sub
