@@ -282,11 +282,11 @@ Public Class AmigaLook
         Dim norme As Double
 
 
-        Dim angle As GVector = CapteurMouvement.GetGVector()
+        Dim gravite As GVector = CapteurMouvement.GetGVector()
 
-        Fz = angle.Z
-        Fx = angle.X
-        Fy = angle.Y
+        Fz = gravite.Z
+        Fx = gravite.X
+        Fy = gravite.Y
         ' Length of the gravity vector. For (3, 4, 0) it is 5, which gives A = 0.6 and T = 0.8.
         norme = Math.Sqrt((Math.Pow(Fx, 2)) + (Math.Pow(Fy, 2)) + (Math.Pow(Fz, 2)))
 
